@@ -178,6 +178,7 @@ Partial Class frmConfigDuLieuDich
         Me.Controls.Add(Me.lblPwd)
         Me.Controls.Add(Me.cboServer)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
         Me.Name = "frmConfigDuLieuDich"
         Me.Text = "Config database"
         Me.ResumeLayout(False)

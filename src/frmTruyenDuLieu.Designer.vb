@@ -369,7 +369,7 @@
         '
         'txtDatabase
         '
-        Me.txtDatabase.Location = New System.Drawing.Point(144, 40)
+        Me.txtDatabase.Location = New System.Drawing.Point(368, 16)
         Me.txtDatabase.Name = "txtDatabase"
         Me.txtDatabase.Size = New System.Drawing.Size(160, 20)
         Me.txtDatabase.TabIndex = 64
@@ -397,7 +397,7 @@
         '
         'txtServer_Dich
         '
-        Me.txtServer_Dich.Location = New System.Drawing.Point(368, 16)
+        Me.txtServer_Dich.Location = New System.Drawing.Point(144, 40)
         Me.txtServer_Dich.Name = "txtServer_Dich"
         Me.txtServer_Dich.Size = New System.Drawing.Size(160, 20)
         Me.txtServer_Dich.TabIndex = 61

@@ -446,7 +446,7 @@ Public Class frmTruyenDuLieu
         Me.myGrid.DataSource = dtBangNguon
         ' The style applies only when MappingName matches the bound table's name.
         Me.tblStyleBang.MappingName = dtBangNguon.TableName
-        dtBangDich = m_DataAccess.Table(sSelect)
+        dtBangDich = m_DataAccess_Dich.Table(sSelect)
         dtKhoaChinh = m_DataAccess.Table("SELECT cu.CONSTRAINT_NAME, cu.COLUMN_NAME,cu.Table_Name " & _
         " FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE cu WHERE EXISTS ( SELECT tc.* FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS " & _
         "tc WHERE tc.CONSTRAINT_TYPE = 'PRIMARY KEY' AND tc.CONSTRAINT_NAME = cu.CONSTRAINT_NAME)")
