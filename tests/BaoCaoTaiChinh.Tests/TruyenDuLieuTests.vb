@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 ''' <summary>
 ''' The main window as Main opens it, against the stand-in: open, tick all, dates, transfer, report.
 ''' </summary>
@@ -207,6 +208,34 @@ Public Class TruyenDuLieuTests
                    Assert.Equal("CT0,CT1,CT2", StandIn.Values("DichThieu", "select ID from PS_ChungTu"))
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub ThoatEndsTheProgram()
+        ' The program in its own process, started as Main starts it; Thoát is clicked on screen.
+        Seed()
+        Dim bin As String = Path.GetDirectoryName(New Uri(GetType(frmTruyenDuLieu).Assembly.CodeBase).LocalPath)
+        For Each ini As String In {"Config.ini", "Config_DuLieuDich.ini"}
+            File.Copy(Path.Combine(Application.StartupPath, ini), Path.Combine(bin, ini), True)
+        Next
+        Dim before() As String = Windows()
+        Using program As Process = Process.Start("mono", """" & Path.Combine(bin, "BaoCaoTaiChinh.exe") & """")
+            Dim window As String = Nothing
+            For i As Integer = 1 To 600
+                window = Windows().Except(before).FirstOrDefault()
+                If window IsNot Nothing Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Process.Start("xdotool", "mousemove --window " & window & " 554 498 click 1").WaitForExit()
+            Assert.True(program.WaitForExit(30000))
+        End Using
+    End Sub
+
+    ''' <summary>The visible windows whose title starts with "Truy".</summary>
+    Private Shared Function Windows() As String()
+        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name Truy") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return xdotool.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+    End Function
 
     <Fact>
     Public Sub ReportShowsRowsSecondsAndDoneFlagPerTable()

@@ -5,7 +5,7 @@ Imports System.Threading
 ''' Runs a test's steps on one STA thread, as the program's own thread would, and answers the modal
 ''' windows that open meanwhile: a message box is recorded and answered with Answer; any other
 ''' dialog is handed once to OnDialog, from the dialog's own loop, so that a test can fill and
-''' click it.
+''' click it. The windows are hidden (not closed, which would end the program) afterwards.
 ''' </summary>
 Public Class Ui
     Public Shared Messages As New List(Of String)
@@ -26,6 +26,9 @@ Public Class Ui
                                     err = ex
                                 End Try
                                 timer.Stop()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                    f.Hide()
+                                Next
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
