@@ -22,9 +22,8 @@ Public Class SqlSession
     Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
     Shared ReadOnly TokRx As New Regex("\s+|--[^\n]*|/\*[\s\S]*?\*/|[Nn]?'(?:[^']|'')*'|\[(?:[^\]]|\]\])*\]|""[^""]*""|\d+(?:\.\d+)?(?:[eE][-+]?\d+)?|[@#]*[\w$]+|<=|>=|<>|!=|\|\||\S")
     Shared ReadOnly StartWords As New HashSet(Of String) From {"select", "insert", "update", "delete", "create", "drop", "alter", "set", "use", "begin", "commit", "rollback", "print", "declare", "exec", "execute", "truncate", "with"}
-    Shared ReadOnly Funcs As New Dictionary(Of String, String) From {{"left", "t_left"}, {"right", "t_right"}, {"len", "length"}, {"isnull", "ifnull"}, {"getdate", "t_getdate"}}
+    Shared ReadOnly Funcs As New Dictionary(Of String, String) From {{"left", "t_left"}}
     Const DateFmt = "yyyy-MM-dd HH:mm:ss.fff"
-    Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_STUB_TRACE") = "1"
 
     Sub New(file As String, db As String)
         DbName = db
@@ -32,9 +31,7 @@ Public Class SqlSession
         Cn.Open()
         Cn.CreateFunction(Of Object, Object, Object, Object)("t_datediff", AddressOf DateDiffFn)
         Cn.CreateFunction(Of Object, Object, Object)("t_left", Function(s, n) If(IsNul(s) OrElse IsNul(n), Nothing, CObj(Left(CStr(s), CInt(n)))))
-        Cn.CreateFunction(Of Object, Object, Object)("t_right", Function(s, n) If(IsNul(s) OrElse IsNul(n), Nothing, CObj(Right(CStr(s), CInt(n)))))
         Cn.CreateFunction(Of Object, Object)("t_normdate", Function(v) If(ToDate(v).HasValue, ToDate(v).Value.ToString(DateFmt, Inv), v))
-        Cn.CreateFunction(Of String)("t_getdate", Function() Date.Now.ToString(DateFmt, Inv), False)
         Exec("PRAGMA foreign_keys=ON")
         If file IsNot Nothing Then Exec("PRAGMA journal_mode=WAL")
         Exec("ATTACH ':memory:' AS INFORMATION_SCHEMA")
@@ -42,7 +39,6 @@ Public Class SqlSession
         Exec("CREATE TABLE INFORMATION_SCHEMA.KEY_COLUMN_USAGE (CONSTRAINT_NAME" & T & ", TABLE_NAME" & T & ", COLUMN_NAME" & T & ", ORDINAL_POSITION int);" &
              "CREATE TABLE INFORMATION_SCHEMA.TABLE_CONSTRAINTS (CONSTRAINT_NAME" & T & ", TABLE_NAME" & T & ", CONSTRAINT_TYPE" & T & ");" &
              "CREATE TABLE INFORMATION_SCHEMA.COLUMNS (TABLE_NAME" & T & ", COLUMN_NAME" & T & ", ORDINAL_POSITION int, DATA_TYPE" & T & ", IS_NULLABLE" & T & ");" &
-             "CREATE TABLE INFORMATION_SCHEMA.TABLES (TABLE_NAME" & T & ", TABLE_TYPE" & T & ");" &
              "CREATE TEMP TABLE sysobjects (name" & T & ", xtype" & T & ");CREATE TEMP TABLE sysdatabases (name" & T & ");")
     End Sub
 
@@ -124,7 +120,6 @@ Public Class SqlSession
     Public Sub Run(sql As String, pars As List(Of SqliteParameter), w As TdsWriter, inProc As Boolean)
         LastError = Nothing
         Dim status = 0, saved = {FmtOnly, Browse}
-        If Trace Then Console.Error.WriteLine(If(inProc, "rpc: ", "batch: ") & sql & If(pars Is Nothing, "", " [" & String.Join(", ", pars.Select(Function(p) p.ParameterName & "=" & Convert.ToString(p.Value))) & "]"))
         Try
             For Each st In Split(TokRx.Matches(sql).Select(Function(m) m.Value).Where(Function(t) Not (Char.IsWhiteSpace(t(0)) OrElse t.StartsWith("--") OrElse t.StartsWith("/*"))).ToList())
                 RunOne(st, pars, w, If(inProc, &HFF, &HFD))
@@ -170,7 +165,7 @@ Public Class SqlSession
 
     ''' <summary>T-SQL tokens of one statement as SQLite text.</summary>
     Function Translate(toks As List(Of String)) As String
-        Dim sb As New StringBuilder, n = toks.Count, i = 0, isCreate = toks(0).Equals("create", StringComparison.OrdinalIgnoreCase), limit = ""
+        Dim sb As New StringBuilder, n = toks.Count, i = 0, isCreate = toks(0).Equals("create", StringComparison.OrdinalIgnoreCase)
         Dim emit = Sub(s As String) sb.Append(s).Append(" "c)
         While i < n
             Dim t = toks(i), l = t.ToLowerInvariant(), nxt = If(i + 1 < n, toks(i + 1), "")
@@ -186,8 +181,6 @@ Public Class SqlSession
                 emit("t_datediff ( '" & toks(i + 1) & "'") : i += 2
             ElseIf nxt = "(" AndAlso Funcs.ContainsKey(l) Then
                 emit(Funcs(l))
-            ElseIf l = "top" AndAlso i < n AndAlso Char.IsDigit(nxt(0)) Then
-                limit = " LIMIT " & nxt : i += 1
             ElseIf isCreate AndAlso (l = "clustered" OrElse l = "nonclustered") Then
             ElseIf isCreate AndAlso l = "on" AndAlso nxt.ToLowerInvariant() = "[primary]" Then
                 i += 1
@@ -199,7 +192,7 @@ Public Class SqlSession
                 emit(t)
             End If
         End While
-        Return sb.ToString() & limit
+        Return sb.ToString()
     End Function
 
     Sub RunOne(toks As List(Of String), pars As List(Of SqliteParameter), w As TdsWriter, doneTok As Integer)
@@ -279,12 +272,6 @@ Public Class SqlSession
             Dim t = m.Groups(1).Value, pk = Constraints().FirstOrDefault(Function(c) c.Type = "PRIMARY KEY" AndAlso c.Table.Equals(t, StringComparison.OrdinalIgnoreCase))
             Return New SqlErr(2627, "Violation of PRIMARY KEY constraint '" & If(pk Is Nothing, "PK_" & t, pk.Name) & "'. Cannot insert duplicate key in object '" & t & "'.")
         End If
-        m = Regex.Match(msg, "NOT NULL constraint failed: (\w+)\.(\w+)")
-        If m.Success Then Return New SqlErr(515, "Cannot insert the value NULL into column '" & m.Groups(2).Value & "', table '" & m.Groups(1).Value & "'; column does not allow nulls. " & If(kind = "update", "UPDATE", "INSERT") & " fails.")
-        m = Regex.Match(msg, "no such table: (?:\w+\.)?(\S+)")
-        If m.Success Then Return New SqlErr(208, "Invalid object name '" & m.Groups(1).Value & "'.")
-        m = Regex.Match(msg, "no such column: (\S+)")
-        If m.Success Then Return New SqlErr(207, "Invalid column name '" & m.Groups(1).Value & "'.")
         Return New SqlErr(50000, msg)
     End Function
 
@@ -459,10 +446,9 @@ Public Class SqlSession
 
     Sub RefreshCatalog()
         Exec("DELETE FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE; DELETE FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS; DELETE FROM INFORMATION_SCHEMA.COLUMNS;" &
-             "DELETE FROM INFORMATION_SCHEMA.TABLES; DELETE FROM temp.sysobjects; DELETE FROM temp.sysdatabases")
+             "DELETE FROM temp.sysobjects; DELETE FROM temp.sysdatabases")
         For Each t In TableNames()
             Exec("INSERT INTO temp.sysobjects VALUES (@a0, 'U')", t)
-            Exec("INSERT INTO INFORMATION_SCHEMA.TABLES VALUES (@a0, 'BASE TABLE')", t)
             For Each r In TableInfo(t).Values
                 Exec("INSERT INTO INFORMATION_SCHEMA.COLUMNS VALUES (@a0, @a1, @a2, @a3, @a4)", t, r(1), CLng(r(0)) + 1, Regex.Match(CStr(r(2)), "^\w*").Value.ToLowerInvariant(), If(CLng(r(3)) = 0, "YES", "NO"))
             Next
