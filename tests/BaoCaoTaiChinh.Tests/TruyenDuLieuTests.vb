@@ -225,8 +225,12 @@ Public Class TruyenDuLieuTests
                 If window IsNot Nothing Then Exit For
                 Threading.Thread.Sleep(100)
             Next
-            Process.Start("xdotool", "mousemove --window " & window & " 554 498 click 1").WaitForExit()
-            Assert.True(program.WaitForExit(30000))
+            ' The window may still be settling on screen: click until the program ends.
+            For i As Integer = 1 To 15
+                Process.Start("xdotool", "mousemove --window " & window & " 554 498 click 1").WaitForExit()
+                If program.WaitForExit(2000) Then Exit For
+            Next
+            Assert.True(program.HasExited)
         End Using
     End Sub
 
