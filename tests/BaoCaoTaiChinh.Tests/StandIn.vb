@@ -1,6 +1,3 @@
-Imports System.Diagnostics
-Imports System.Threading
-
 ''' <summary>
 ''' Starts the SQL Server stand-in once for the test run, with the accounting schema loaded into
 ''' the source (Nguon), the destination (Dich), a database that lacks PS_KhauHao and Sys_MaChungTu

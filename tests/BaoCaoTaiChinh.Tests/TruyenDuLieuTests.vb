@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 ''' <summary>
 ''' The main window as Main opens it, against the stand-in: open, tick all, dates, transfer, report.
 ''' </summary>

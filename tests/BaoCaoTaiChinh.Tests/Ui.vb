@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
-
 ''' <summary>
 ''' Runs a test's steps on one STA thread, as the program's own thread would, and answers the modal
 ''' windows that open meanwhile: a message box is recorded and answered with Answer; any other
