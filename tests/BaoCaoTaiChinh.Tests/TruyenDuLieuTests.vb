@@ -73,6 +73,8 @@ Public Class TruyenDuLieuTests
                    Seed()
                    Dim f As frmTruyenDuLieu = Open()
                    Assert.Equal({"127.0.0.1," & StandIn.Port, "Nguon", "127.0.0.1," & StandIn.Port, "Dich"}, {f.txtServer.Text, f.txtDatabase.Text, f.txtServer_Dich.Text, f.txtDatabase_Dich.Text})
+                   ' Each database's boxes stand on its own row: source above, destination below.
+                   Assert.Equal({f.lblMayChu.Top, f.Label3.Top}, {f.txtDatabase.Top, f.txtServer_Dich.Top})
                    Dim bang As DataTable = Grid(f.myGrid)
                    Assert.Equal(27, bang.Rows.Count)
                    Assert.Equal({1, 0}, {CInt(bang.Rows(0)("STT")), CInt(bang.Rows(0)("SoLuongFK"))})
