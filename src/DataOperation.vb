@@ -130,6 +130,9 @@ Public Class DataOperation
             cmd = Nothing
             r = Nothing
             RaiseDataError("Fields", ex, "Không thể truy vấn dữ liệu" & vbCr & ".SQLEx:" & mySql & vbCr & "Lỗi:" & ex.Message)
+        Catch ex As Exception
+            r.Close()
+            Throw
         End Try
     End Function
 
@@ -215,12 +218,13 @@ Public Class DataOperation
                 trans.Commit()
                 Return True
             Catch ex As SqlException
-                trans.Rollback()
+                If Not trans Is Nothing Then trans.Rollback()
                 ' mySql still holds the statement that failed, so the message names it.
                 RaiseDataError("ExcecuteBatch", ex, "Không thể thực hiện lệnh, vui lòng kiểm tra câu lệnh thực thi." & vbCr & "SQlEx:" & mySql & vbCr & "Lỗi:" & ex.Message)
                 Return False
             End Try
         Else
+            Return True
         End If
     End Function
 
@@ -440,6 +444,8 @@ Public Class DataOperation
             ' writer is never closed.
             oWrite.AutoFlush = True
         End If
+        ' Each line goes at the end of the file, after what this and any other writer have logged.
+        oWrite.BaseStream.Seek(0, SeekOrigin.End)
         ' Now.ToString uses the current culture's date format.
         oWrite.WriteLine(Now.ToString & ": " & sText)
     End Sub

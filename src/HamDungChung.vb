@@ -82,6 +82,7 @@ Module HamDungChung
         cnn = New SqlConnection(sCnstr)
         ' An unreachable server or bad login throws here, before m_DataAccess is set.
         cnn.Open()
+        cnn.Close()
         m_DataAccess = New DataOperation(sCnstr)
     End Sub
     Public Sub GetSystemInfo_DuLieuDich()
@@ -135,7 +136,7 @@ Module HamDungChung
         sWriter.WriteLine("PWD=" & sPWD_Dich)
         sWriter.Flush()
         sWriter.Close()
-        GetSystemInfo()
+        GetSystemInfo_DuLieuDich()
     End Sub
 
     Public Function Chuoi(ByVal obj As Object) As String
@@ -213,10 +214,13 @@ Module HamDungChung
             bd = Nothing
             Return True
         Catch sqlEx As SqlException
-            ' tran is still Nothing if the failure came before BeginTransaction. Only SqlException
-            ' is caught here; other exceptions reach the caller.
+            ' tran is still Nothing if the failure came before BeginTransaction. Other exceptions
+            ' reach the caller after the same rollback.
             If Not tran Is Nothing Then tran.Rollback()
             Return False
+        Catch ex As Exception
+            If Not tran Is Nothing Then tran.Rollback()
+            Throw
         End Try
     End Function
 

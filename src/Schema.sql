@@ -1,6 +1,6 @@
 -- Accounting database schema in its plainest working form: the tables that the program names,
 -- each with its primary key, the columns that it reads or filters on, and the foreign keys that
--- its copying order implies. Detail and partner rows go with the rows they reference.
+-- its copying order implies. Partner rows go with the rows they reference.
 CREATE TABLE Sys_ThongTinKhachHang (MaCty nvarchar(20) NOT NULL, TenCty nvarchar(200) NULL, NamLamViec int NULL,
   CONSTRAINT PK_Sys_ThongTinKhachHang PRIMARY KEY (MaCty))
 GO
@@ -68,7 +68,7 @@ CREATE TABLE PS_PhieuYeuCau (ID nvarchar(20) NOT NULL, NgayPhieuYeuCau datetime 
 GO
 CREATE TABLE PS_PhieuYeuCauChiTiet (MaChiTiet nvarchar(20) NOT NULL, ID nvarchar(20) NOT NULL, SoTien float NULL,
   CONSTRAINT PK_PS_PhieuYeuCauChiTiet PRIMARY KEY (MaChiTiet),
-  CONSTRAINT FK_PS_PhieuYeuCauChiTiet_PS_PhieuYeuCau FOREIGN KEY (ID) REFERENCES PS_PhieuYeuCau (ID) ON DELETE CASCADE)
+  CONSTRAINT FK_PS_PhieuYeuCauChiTiet_PS_PhieuYeuCau FOREIGN KEY (ID) REFERENCES PS_PhieuYeuCau (ID))
 GO
 CREATE TABLE PS_BaoGia (ID nvarchar(20) NOT NULL, NgayBaogia datetime NULL, Thang int NULL, MaCty nvarchar(20) NULL, TenCty nvarchar(200) NULL, MaDoiTuong nvarchar(20) NULL,
   CONSTRAINT PK_PS_BaoGia PRIMARY KEY (ID),
@@ -76,7 +76,7 @@ CREATE TABLE PS_BaoGia (ID nvarchar(20) NOT NULL, NgayBaogia datetime NULL, Than
 GO
 CREATE TABLE PS_BaoGiaChitiet (MaChiTiet nvarchar(20) NOT NULL, ID nvarchar(20) NOT NULL, SoTien float NULL,
   CONSTRAINT PK_PS_BaoGiaChitiet PRIMARY KEY (MaChiTiet),
-  CONSTRAINT FK_PS_BaoGiaChitiet_PS_BaoGia FOREIGN KEY (ID) REFERENCES PS_BaoGia (ID) ON DELETE CASCADE)
+  CONSTRAINT FK_PS_BaoGiaChitiet_PS_BaoGia FOREIGN KEY (ID) REFERENCES PS_BaoGia (ID))
 GO
 CREATE TABLE PS_DonHang (ID nvarchar(20) NOT NULL, NgayDonHang datetime NULL, Thang int NULL, MaCty nvarchar(20) NULL, TenCty nvarchar(200) NULL, MaDoiTuong nvarchar(20) NULL,
   CONSTRAINT PK_PS_DonHang PRIMARY KEY (ID),
@@ -84,7 +84,7 @@ CREATE TABLE PS_DonHang (ID nvarchar(20) NOT NULL, NgayDonHang datetime NULL, Th
 GO
 CREATE TABLE PS_DonHangChiTiet (MaChiTiet nvarchar(20) NOT NULL, ID nvarchar(20) NOT NULL, SoTien float NULL,
   CONSTRAINT PK_PS_DonHangChiTiet PRIMARY KEY (MaChiTiet),
-  CONSTRAINT FK_PS_DonHangChiTiet_PS_DonHang FOREIGN KEY (ID) REFERENCES PS_DonHang (ID) ON DELETE CASCADE)
+  CONSTRAINT FK_PS_DonHangChiTiet_PS_DonHang FOREIGN KEY (ID) REFERENCES PS_DonHang (ID))
 GO
 CREATE TABLE PS_ChungTu (ID nvarchar(20) NOT NULL, ChungTuID nvarchar(10) NULL, NoiBo bit NULL, NgayNhap datetime NULL, Thang int NULL, MaCty nvarchar(20) NULL, TenCty nvarchar(200) NULL, MaDoiTuong nvarchar(20) NULL,
   CONSTRAINT PK_PS_ChungTu PRIMARY KEY (ID),
@@ -92,9 +92,9 @@ CREATE TABLE PS_ChungTu (ID nvarchar(20) NOT NULL, ChungTuID nvarchar(10) NULL, 
 GO
 CREATE TABLE PS_ChiTiet (MaChiTiet nvarchar(20) NOT NULL, ID nvarchar(20) NOT NULL, SoTien float NULL,
   CONSTRAINT PK_PS_ChiTiet PRIMARY KEY (MaChiTiet),
-  CONSTRAINT FK_PS_ChiTiet_PS_ChungTu FOREIGN KEY (ID) REFERENCES PS_ChungTu (ID) ON DELETE CASCADE)
+  CONSTRAINT FK_PS_ChiTiet_PS_ChungTu FOREIGN KEY (ID) REFERENCES PS_ChungTu (ID))
 GO
 CREATE TABLE PS_BangKeGTGT (MaChiTiet nvarchar(20) NOT NULL, ID nvarchar(20) NOT NULL, SoTien float NULL,
   CONSTRAINT PK_PS_BangKeGTGT PRIMARY KEY (MaChiTiet),
-  CONSTRAINT FK_PS_BangKeGTGT_PS_ChungTu FOREIGN KEY (ID) REFERENCES PS_ChungTu (ID) ON DELETE CASCADE)
+  CONSTRAINT FK_PS_BangKeGTGT_PS_ChungTu FOREIGN KEY (ID) REFERENCES PS_ChungTu (ID))
 GO

@@ -118,6 +118,7 @@ Public Class frmConfigDuLieuDich
                 cboDatabase.Items.Add(db.Name)
             End With
         Next
+        Server.DisConnect()
 
         ' Clearing the items does not clear the typed text, so the saved database name is put back
         ' even when it is not among the listed databases.

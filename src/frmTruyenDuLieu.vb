@@ -280,7 +280,17 @@ Public Class frmTruyenDuLieu
 
             '---Chuan bi du lieu truyen---------------
             '----Bang chinh
-            ' Xoa du lieu ben dich
+            ' Xoa du lieu ben dich: the detail rows of these main rows go first, since they
+            ' reference them.
+            For Each sBangChiTiet In colBangChiTiet
+                If dtBangNguon.Select("ChonKetChuyen=True and table_name='" & sBangChiTiet & "'").Length > 0 And dtBangDich.Select("table_name='" & sBangChiTiet & "'").Length > 0 Then
+                    Dim sNoiBang As String = ""
+                    For Each sKhoa As String In KhoaChinhs(sBangChinh)
+                        sNoiBang &= sBangChiTiet & "." & sKhoa & "=" & sBangChinh & "." & sKhoa & " and "
+                    Next
+                    m_DataAccess_Dich.Excecute("Delete from " & sBangChiTiet & " where exists (select * from " & sBangChinh & " where " & sNoiBang & sFilter & ")")
+                End If
+            Next
             Dim sSelect As String = "Delete from " & sBangChinh & " where " & sFilter
             m_DataAccess_Dich.Excecute(sSelect)
             sSelect = "Select * from " & sBangChinh & " where " & sFilter
@@ -342,17 +352,16 @@ Public Class frmTruyenDuLieu
             If colPK.Count = 0 Then
                 isInsert = True
             Else 'Kiem tra ban ghi da ton tai theo khoa chinh chua?
+                Dim sDieuKienKhoa As String = ""
                 For Each sPK As String In colPK
                     ' Zeroing STT means an STT key is compared as 0, and 0 is what gets copied.
                     If sPK.ToUpper = "STT" Then row("STT") = 0 ' Cot khong truyen
-                    ' Each key column is looked up on its own. A row is skipped only when every
-                    ' one of its key values appears in desTable. The value is compared as a quoted
+                    ' The key columns are looked up together. A row is skipped only when one row of
+                    ' desTable holds all of its key values. Each value is compared as a quoted
                     ' string.
-                    If desTable.Select(sPK & "='" & Chuoi(row(sPK)) & "'").Length = 0 Then
-                        isInsert = True
-                        Exit For
-                    End If
+                    sDieuKienKhoa &= " and " & sPK & "='" & Chuoi(row(sPK)) & "'"
                 Next
+                isInsert = desTable.Select(sDieuKienKhoa.Substring(5)).Length = 0
             End If
             If isInsert Then
                 Dim r As DataRow = dtReturn.NewRow

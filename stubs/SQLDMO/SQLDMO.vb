@@ -124,6 +124,11 @@ Public Class SQLServer
         Throw New NotSupportedException("The SQL-DMO stand-in cannot start a SQL Server service.")
     End Sub
 
+    ''' <summary>Ends the session that Connect began.</summary>
+    Public Sub DisConnect()
+        m_Cnstr = Nothing
+    End Sub
+
     ''' <summary>The databases of the connected server.</summary>
     Public ReadOnly Property Databases() As List(Of Database)
         Get

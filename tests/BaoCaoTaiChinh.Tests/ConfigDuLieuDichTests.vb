@@ -52,6 +52,7 @@ Public Class ConfigDuLieuDichTests
                    Dim f As New frmTruyenDuLieu
                    f.Show()
                    Dim opened, listed, afterWrongLogin As String
+                   Dim nguon As DataOperation = DuLieuNguon.m_DataAccess
                    Ui.OnDialog = Sub(d)
                                      Dim c As frmConfigDuLieuDich = CType(d, frmConfigDuLieuDich)
                                      opened = String.Join("|", c.cboServer.Text, c.txtUID.Text, c.txtPwd.Text, c.cboDatabase.Text, Items(c.cboServer))
@@ -72,6 +73,8 @@ Public Class ConfigDuLieuDichTests
                    Assert.Equal(listed.Split("|"c)(0), afterWrongLogin)
                    Assert.Contains("Database=DichThieu", File.ReadAllLines(Ini))
                    Assert.Equal("DichThieu", f.txtDatabase_Dich.Text)
+                   ' Saving the destination leaves the source as it was loaded.
+                   Assert.Same(nguon, DuLieuNguon.m_DataAccess)
 
                    ' Exit closes without saving.
                    Ui.OnDialog = Sub(d)

@@ -41,11 +41,23 @@ Public Class DataOperationTests
                    Assert.True(d.UpdateTable(dt, "select * from DM_Kho"))
                    Assert.Equal("K1:Kho mới,K3:Kho ba", Kho())
 
-                   Using log As New StreamReader(New FileStream(Path.Combine(Application.StartupPath, "logfile.txt"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-                       Assert.Contains(": select * from DM_Kho where ID='K9'", log.ReadToEnd())
-                   End Using
+                   ' Another DataOperation, and then this one, add their lines after what the log holds.
+                   Dim before As String = Log()
+                   Assert.Contains(": select * from DM_Kho where ID='K9'", before)
+                   Call New DataOperation(StandIn.Cnstr("Khac")).KiemTraDuLieu("select * from DM_Kho where ID='K8'")
+                   d.KiemTraDuLieu("select ID from DM_Kho")
+                   Dim after As String = Log()
+                   Assert.StartsWith(before, after)
+                   Assert.Contains(": select * from DM_Kho where ID='K8'", after)
+                   Assert.EndsWith(": select ID from DM_Kho" & Environment.NewLine, after)
                End Sub)
     End Sub
+
+    Private Shared Function Log() As String
+        Using reader As New StreamReader(New FileStream(Path.Combine(Application.StartupPath, "logfile.txt"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
 
     <Fact>
     Public Sub EmptyResultsFailuresAndServerErrorsFollowTheirRules()
@@ -60,6 +72,9 @@ Public Class DataOperationTests
                    Assert.Equal("", Kho())
 
                    d.Excecute("INSERT INTO DM_VatTu (MaVatTu) VALUES ('V1')")
+                   ' Two columns of one name: Fields fails, and its reader is closed for the next call.
+                   Assert.Throws(Of ArgumentException)(Sub() d.Fields("select MaVatTu, TenVatTu as MaVatTu from DM_VatTu"))
+                   Assert.True(d.KiemTraDuLieu("select * from DM_VatTu"))
                    Assert.StartsWith("Trùng mã hàng!!!", ErrorOf(Sub() d.Excecute("INSERT INTO DM_VatTu (MaVatTu) VALUES ('V1')")))
                    Assert.StartsWith("Mã hàng không tồn tại. Vui lòng thêm mới trước khi lưu!!!", ErrorOf(Sub() d.Excecute("INSERT INTO PS_ChiTiet (ID, MaVatTu) VALUES ('C1', 'V9')")))
                    d.Excecute("INSERT INTO PS_ChiTiet (ID, MaVatTu) VALUES ('C1', 'V1')")
@@ -111,6 +126,16 @@ Public Class DataOperationTests
                        dt.Rows.Add("K1", "")
                        Assert.False(HamDungChung.UpdateTable(cn, dt, "select * from DM_Kho"))
                        Assert.Equal("K1:Kho một,K3:Kho ba", Kho())
+
+                       ' A row deleted meanwhile: the concurrency error reaches the caller after the
+                       ' rollback, and cn takes the next command.
+                       dt = HamDungChung.Table(cn, "select * from DM_Kho order by ID")
+                       StandIn.Exec("Khac", "Delete from DM_Kho where ID='K3'")
+                       dt.Rows(0)("TenKho") = "Kho 1"
+                       dt.Rows(1)("TenKho") = "Kho 3"
+                       Assert.Throws(Of DBConcurrencyException)(Sub() HamDungChung.UpdateTable(cn, dt, "select * from DM_Kho"))
+                       Assert.True(HamDungChung.KiemTraDuLieu(cn, "select * from DM_Kho"))
+                       Assert.Equal("K1:Kho một", Kho())
 
                        Assert.Null(HamDungChung.Table(cn, "select * from KhongCo"))
                        Assert.StartsWith("Không thể truy vấn dữ liệu." & vbCr & "SQLEx:select * from KhongCo", Ui.Messages.Single())

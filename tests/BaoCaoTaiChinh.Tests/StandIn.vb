@@ -75,11 +75,11 @@ Public Class StandIn
         Return String.Join(",", Query(db, sql).Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray)).OrderBy(Function(s) s))
     End Function
 
-    Private Shared ReadOnly Tables() As String = {"PS_ChungTu", "PS_PhieuYeuCau", "PS_BaoGia", "PS_DonHang", "DM_DoiTuongCongNo", "PS_TaiSan",
+    Private Shared ReadOnly Tables() As String = {"PS_ChiTiet", "PS_BangKeGTGT", "PS_PhieuYeuCauChiTiet", "PS_BaoGiaChitiet", "PS_DonHangChiTiet", "PS_ChungTu", "PS_PhieuYeuCau", "PS_BaoGia", "PS_DonHang", "DM_DoiTuongCongNo", "PS_TaiSan",
         "PS_KhauHao", "PS_CongNoHoaDon", "PS_CongNoHoaDon_PhaiTra", "PS_FIFO_VatTuNhap", "PS_LIFO_VatTuNhap", "PS_TTDD_VatTuNhap", "PS_NgoaiTeNhap",
         "Sys_MaChungTu", "Sys_ThongTinKhachHang"}
 
-    ''' <summary>Empties every table of the source and both destinations (details go with their headers).</summary>
+    ''' <summary>Empties every table of the source and both destinations (partner rows go with theirs).</summary>
     Public Shared Sub Clear()
         For Each db As String In {"Nguon", "Dich", "DichThieu"}
             Exec(db, Tables.Where(Function(t) db <> "DichThieu" OrElse (t <> "PS_KhauHao" AndAlso t <> "Sys_MaChungTu")).Select(Function(t) "Delete from " & t).ToArray())

@@ -127,12 +127,24 @@ Public Class TruyenDuLieuTests
     Public Sub TransferCopiesCataloguesRangeAndHeaderDetailGroups()
         Ui.Run(Sub()
                    Seed()
-                   Transfer()
+                   ' A catalogue with a two-column key: V1/K2 is copied though V1 and K2 each stand in other rows.
+                   For Each db As String In {"Nguon", "Dich"}
+                       StandIn.Exec(db, "CREATE TABLE DM_GiaBan (MaVatTu nvarchar(20) NOT NULL, MaKho nvarchar(20) NOT NULL, Gia float NULL, CONSTRAINT PK_DM_GiaBan PRIMARY KEY (MaVatTu, MaKho))",
+                                    "INSERT INTO DM_GiaBan (MaVatTu, MaKho, Gia) VALUES ('V1', 'K1', 1)", "INSERT INTO DM_GiaBan (MaVatTu, MaKho, Gia) VALUES ('V2', 'K2', 2)")
+                   Next
+                   StandIn.Exec("Nguon", "INSERT INTO DM_GiaBan (MaVatTu, MaKho, Gia) VALUES ('V1', 'K2', 3)")
+                   Try
+                       Transfer()
+                       Assert.Equal("V1:K1:1,V1:K2:3,V2:K2:2", StandIn.Values("Dich", "select * from DM_GiaBan"))
+                   Finally
+                       StandIn.Exec("Nguon", "DROP TABLE DM_GiaBan")
+                       StandIn.Exec("Dich", "DROP TABLE DM_GiaBan")
+                   End Try
                    Assert.StartsWith("Hoàn tất trong ", Ui.Messages.Last())
                    ' Catalogue: rows whose key the destination lacks; the destination's own rows stay.
                    Assert.Equal("KH01:Tên riêng,KH02:Khách 2,KH09:Khách riêng", StandIn.Values("Dich", "select MaDoiTuong, TenDoiTuong from DM_DoiTuongCongNo"))
                    ' Range with opening balances: CT3 (April) is left out, the destination's CTX of the
-                   ' range is replaced, CTY (June) stays; details go with their headers.
+                   ' range is replaced with its detail CTX-1, CTY (June) stays.
                    Assert.Equal("CT0,CT1,CT2,CTY", StandIn.Values("Dich", "select ID from PS_ChungTu"))
                    Assert.Equal("CT1-1,CT2-1", StandIn.Values("Dich", "select MaChiTiet from PS_ChiTiet"))
                    Assert.Equal("CT1-V", StandIn.Values("Dich", "select MaChiTiet from PS_BangKeGTGT"))
