@@ -247,9 +247,9 @@ Public Class TruyenDuLieuTests
         End Using
     End Sub
 
-    ''' <summary>The visible windows whose title starts with "Truy".</summary>
+    ''' <summary>The visible top-level windows whose title holds "Truy" (controls are windows too, named by their text).</summary>
     Private Shared Function Windows() As String()
-        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name Truy") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", "search --maxdepth 1 --onlyvisible --name Truy") With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Return xdotool.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
         End Using
     End Function
