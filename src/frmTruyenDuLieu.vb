@@ -418,11 +418,11 @@ Public Class frmTruyenDuLieu
             dr("HoanTat") = False
             dtBangBaocao.Rows.Add(dr)
             ' When the continue-on-error box is checked, a failure is recorded and skipped.
-            ' Otherwise answering No raises error 522, which the Catch in TruyenDuLieu receives,
+            ' Otherwise answering No raises srError, which the Catch in TruyenDuLieu receives,
             ' so the rest of the run stops. Tables already written stay written.
             If chkBoQuaBangDuLieuDaCo.Checked Then Exit Sub
             If MsgBox(ex.Message & vbCr & "Tiếp tục?", MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2) = MsgBoxResult.No Then
-                Err.Raise(522, "CapNhatBang", ex.Message)
+                Err.Raise(srError, "CapNhatBang", ex.Message)
             End If
         End Try
     End Sub
