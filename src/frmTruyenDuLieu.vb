@@ -121,7 +121,7 @@ Public Class frmTruyenDuLieu
             arrBangDaDuocTruyen = New ArrayList
             myPrg.Value = 0
             ' Each successful CapNhatBang call adds one step and the catalogue phase adds one more
-            ' at 685, so 10 selected tables give a maximum of 20.
+            ' after DM_DoiTuongcongNo, so 10 selected tables give a maximum of 20.
             myPrg.Maximum = 2 * dtBangNguon.Select("ChonKetChuyen=True").Length
 
             TruyenDuLieuPhatSinh("PS_KhauHao", "NgayNhap", dteTungay.Value, dteDenNgay.Value, chkBaoGomDuLieuDauKy.Checked)
@@ -220,7 +220,7 @@ Public Class frmTruyenDuLieu
             'Cap nhat thong tin cong ty tren nguon
             sFilter = "Update " & sBang & " set MaCty='" & ChuoiSql(sMaCty) & "',TenCty=N'" & ChuoiSql(sTenCty) & "' where " & sDieuKienNgay
             ' Source rows in the range are stamped with this company's MaCty/TenCty first, so the
-            ' filter at 747 selects them. The destination delete at 751 then clears the same rows,
+            ' filter below selects them. The destination delete then clears the same rows,
             ' leaving dtDich empty and every source row to be inserted.
             m_DataAccess.Excecute(sFilter)
             sFilter = sDieuKienNgay & " and MaCty='" & ChuoiSql(sMaCty) & "' and TenCty=N'" & ChuoiSql(sTenCty) & "'"
@@ -396,8 +396,8 @@ Public Class frmTruyenDuLieu
 
             m_DataAccess_Dich.UpdateTable(dt, sSql)
             myPrg.Value += 1
-            ' Only successful tables are added here. The loops at 686 and 715 therefore retry a
-            ' table that failed when it was called by name, such as PS_TaiSan.
+            ' Only successful tables are added here. The SoLuongFK>0 loops in TruyenDuLieu therefore
+            ' retry a table that failed when it was called by name, such as PS_TaiSan.
             arrBangDaDuocTruyen.Add(sBang.ToUpper)
 
             dr("TableID") = sBang
