@@ -50,7 +50,6 @@ Module HamDungChung
         Dim cnn As SqlConnection
         Dim intPos As Integer
         Dim strKey, strValue As String
-        Dim mao() As Integer
         While Not EOF(1)
             strValue = LineInput(1)
             intPos = InStr(1, strValue, "=")
@@ -73,11 +72,9 @@ Module HamDungChung
                 End Select
             End If
         End While
-        ReDim mao(0)
-        mao(0) = 1
         ' Closes file number 1. Both readers use that number, so only one of them can have a file
         ' open at a time.
-        FileClose(mao)
+        FileClose(1)
         sCnstr = "server=" & sSERVER & ";uid=" & sUID & ";pwd=" & sPWD & ";database=" & sDatabase
         cnn = New SqlConnection(sCnstr)
         ' An unreachable server or bad login throws here, before m_DataAccess is set.
@@ -96,7 +93,6 @@ Module HamDungChung
             frmconfig.ShowDialog()
         Else
             FileOpen(1, Application.StartupPath + "\Config_DuLieuDich.ini", OpenMode.Input) ' Dùng riêng biệt không cho đụng dến      
-            Dim mao() As Integer
             While Not EOF(1)
                 strValue = LineInput(1)
                 intPos = InStr(1, strValue, "=")
@@ -115,9 +111,7 @@ Module HamDungChung
                     End Select
                 End If
             End While
-            ReDim mao(0)
-            mao(0) = 1
-            FileClose(mao)
+            FileClose(1)
             sCnstr_Dich = "server=" & sSERVER_Dich & ";uid=" & sUID_Dich & ";pwd=" & sPWD_Dich & ";database=" & sDatabase_Dich
             m_DataAccess_Dich = New DataOperation(sCnstr_Dich)
         End If
