@@ -20,13 +20,11 @@ Public Class frmConfigDuLieuDich
     'Danh sach may chu
     Private Sub ListServerGroups(ByVal ServerGroups As ServerGroups)
         Dim ServerGroup As ServerGroup
-        Dim System As _ServerGroup
         For Each ServerGroup In ServerGroups
-            System = CType(ServerGroup, _ServerGroup)
             ' Nested groups are listed first, so their servers appear above this group's own
             ' servers.
-            If System.ServerGroups.Count > 0 Then
-                ListServerGroups(System.ServerGroups)
+            If ServerGroup.ServerGroups.Count > 0 Then
+                ListServerGroups(ServerGroup.ServerGroups)
             End If
             ListRegisteredServers(ServerGroup)
         Next ServerGroup
@@ -34,13 +32,9 @@ Public Class frmConfigDuLieuDich
 
     Private Sub ListRegisteredServers(ByVal ServerGroup As ServerGroup)
         Dim RegisteredServer As RegisteredServer
-        Dim System As _ServerGroup
-        System = CType(ServerGroup, _ServerGroup)
-        For Each RegisteredServer In System.RegisteredServers
-            Dim Server As _RegisteredServer
-            Server = CType(RegisteredServer, _RegisteredServer)
+        For Each RegisteredServer In ServerGroup.RegisteredServers
             ' Names are added as found, so a server registered in two groups appears twice.
-            cboServer.Items.Add(Server.Name)
+            cboServer.Items.Add(RegisteredServer.Name)
         Next RegisteredServer
     End Sub
 
@@ -49,7 +43,7 @@ Public Class frmConfigDuLieuDich
         ' Refresh the ServerGroup collection
         App.ServerGroups.Refresh()
         'List the servers recursively
-        ListServerGroups(CType(App, _Application).ServerGroups)
+        ListServerGroups(App.ServerGroups)
         App = Nothing
 
         cboServer.Text = DuLieuDich.sSERVER_Dich
@@ -114,9 +108,7 @@ Public Class frmConfigDuLieuDich
         cboDatabase.Text = ""
         Dim db As Database
         For Each db In Server.Databases
-            With db
-                cboDatabase.Items.Add(db.Name)
-            End With
+            cboDatabase.Items.Add(db.Name)
         Next
         Server.DisConnect()
 

@@ -3,15 +3,10 @@
 ' come from RegisteredServers.txt beside the program, one server a line, all in one group; with no
 ' file there are none. SQLServer connects through SqlClient.
 
-Public Interface _Application
-    ReadOnly Property ServerGroups() As ServerGroups
-End Interface
-
 Public Class Application
-    Implements _Application
     Private ReadOnly m_Groups As New ServerGroups()
 
-    Public ReadOnly Property ServerGroups() As ServerGroups Implements _Application.ServerGroups
+    Public ReadOnly Property ServerGroups() As ServerGroups
         Get
             Return m_Groups
         End Get
@@ -51,42 +46,31 @@ Public Class ServerGroups
     End Function
 End Class
 
-Public Interface _ServerGroup
-    ReadOnly Property ServerGroups() As ServerGroups
-    ReadOnly Property RegisteredServers() As List(Of RegisteredServer)
-End Interface
-
 Public Class ServerGroup
-    Implements _ServerGroup
     Private ReadOnly m_Groups As New ServerGroups(False)
     Private ReadOnly m_Servers As New List(Of RegisteredServer)
 
-    Public ReadOnly Property ServerGroups() As ServerGroups Implements _ServerGroup.ServerGroups
+    Public ReadOnly Property ServerGroups() As ServerGroups
         Get
             Return m_Groups
         End Get
     End Property
 
-    Public ReadOnly Property RegisteredServers() As List(Of RegisteredServer) Implements _ServerGroup.RegisteredServers
+    Public ReadOnly Property RegisteredServers() As List(Of RegisteredServer)
         Get
             Return m_Servers
         End Get
     End Property
 End Class
 
-Public Interface _RegisteredServer
-    ReadOnly Property Name() As String
-End Interface
-
 Public Class RegisteredServer
-    Implements _RegisteredServer
     Private ReadOnly m_Name As String
 
     Public Sub New(ByVal name As String)
         m_Name = name
     End Sub
 
-    Public ReadOnly Property Name() As String Implements _RegisteredServer.Name
+    Public ReadOnly Property Name() As String
         Get
             Return m_Name
         End Get
