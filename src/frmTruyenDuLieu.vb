@@ -1,4 +1,4 @@
-Imports LoiData
+Imports BaoCaoTaiChinh.LoiData
 ''' <summary>
 ''' Form that copies the selected tables from the source database (m_DataAccess) to the destination
 ''' (m_DataAccess_Dich) and records rows copied and time taken per table in dtBangBaocao.
